@@ -1,0 +1,55 @@
+' Drives the forms as a user would: pumps their message loop and answers their modal boxes.
+Public Module Ui
+
+    ''' <summary>Pumps the message loop until Condition holds.</summary>
+    Public Sub WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 30)
+        Dim Deadline As Date = Now.AddSeconds(Seconds)
+        Do Until Condition()
+            If Now > Deadline Then Throw New TimeoutException()
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Gives each modal box that opens the next reply: the button to press on a message box, the
+    ''' file name to save as in a file dialog. Returns the text of each box answered (the message,
+    ''' or the dialog's title).
+    ''' </summary>
+    Public Function Answer(ByVal ParamArray Replies() As String) As List(Of String)
+        Dim Seen As New List(Of String)
+        Dim Answered As New List(Of Form)
+        Dim Watch As New Timer With {.Interval = 100}
+        AddHandler Watch.Tick,
+            Sub()
+                For Each Box As Form In Application.OpenForms.Cast(Of Form).ToList()
+                    If Box.Modal AndAlso Not Answered.Contains(Box) AndAlso Seen.Count < Replies.Length Then
+                        Answered.Add(Box)
+                        Dim Reply As String = Replies(Seen.Count)
+                        Dim Message = Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                        If Message Is Nothing Then
+                            Seen.Add(Box.Text)
+                            Find(Of ComboBox)(Box, Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Reply
+                            Reply = "Save"
+                        Else
+                            Seen.Add(CStr(Message.GetValue(Box)))
+                        End If
+                        Find(Of Button)(Box, Function(b) b.Text.Replace("&", "") = Reply).PerformClick()
+                    End If
+                Next
+                If Seen.Count = Replies.Length Then Watch.Stop()
+            End Sub
+        Watch.Start()
+        Return Seen
+    End Function
+
+    Private Function Find(Of T As Control)(ByVal Parent As Control, ByVal Match As Func(Of T, Boolean)) As T
+        For Each Child As Control In Parent.Controls
+            If TypeOf Child Is T AndAlso Match(DirectCast(Child, T)) Then Return DirectCast(Child, T)
+            Dim Found As T = Find(Child, Match)
+            If Found IsNot Nothing Then Return Found
+        Next
+        Return Nothing
+    End Function
+
+End Module
