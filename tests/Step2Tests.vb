@@ -1,4 +1,5 @@
 Public Class Step2Tests
+    Implements IDisposable
 
     <Fact>
     Public Sub ReportsAPortThatCannotBeOpened()
@@ -6,8 +7,29 @@ Public Class Step2Tests
         Dim Seen = Answer("OK")
         Program.Forms.frmStep2.Show()
         WaitFor(Function() Seen.Count = 1)
-        Program.Forms.frmStep2.Close()
         Assert.StartsWith("The communications port '" & ComPort & "' could not be opened.  Please ensure", Seen(0))
+    End Sub
+
+    <Fact>
+    Public Sub ReceivesTheDirectoryAndListsItsPilesForStep3()
+        ShowStep2()
+        ' The end tag arrives split across two reads.
+        Dim Directory = Sample("directory.txt")
+        Dim Split = Directory.IndexOf("RECORDS") + 3
+        Send(Directory.Substring(0, Split))
+        WaitFor(Function() Program.Forms.frmStep2.lblWaiting.Text.StartsWith("Receiving Data"))
+        Send(Directory.Substring(Split))
+        WaitFor(Function() Program.Forms.frmStep2.btnNext.Enabled)
+        Assert.Equal("Directory Information Received.", Program.Forms.frmStep2.lblTitle.Text)
+
+        Program.Forms.frmStep2.btnNext.PerformClick()
+        WaitFor(Function() Program.Forms.frmStep3.Visible)
+        Assert.Equal("A12: P7 (340 blows)" & vbCrLf & "A12: P8 (285 blows)" & vbCrLf & "B3: P1 (120 blows)" & vbCrLf,
+                     Program.Forms.frmStep3.txtPileList.Text)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseAll()
     End Sub
 
 End Class

@@ -1,5 +1,10 @@
-' Drives the forms as a user would: pumps their message loop and answers their modal boxes.
+' Drives the forms as a user would: pumps their message loop, sends the PDM unit's transmissions
+' down the port file and answers the forms' modal boxes.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Module Ui
+
+    Public Const PortIsOpen As String = "Waiting for data from PDM unit..."
 
     ''' <summary>Pumps the message loop until Condition holds.</summary>
     Public Sub WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 30)
@@ -9,6 +14,32 @@ Public Module Ui
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         Loop
+    End Sub
+
+    ''' <summary>Shows Step 2 as the program does, its port a new temporary file.</summary>
+    Public Sub ShowStep2()
+        ComPort = Path.GetTempFileName()
+        Program.Forms.frmStep2.Show()
+        WaitFor(Function() Program.Forms.frmStep2.lblWaiting.Text = PortIsOpen)
+    End Sub
+
+    ''' <summary>One of the PDM unit's sample transmissions in stubs/.</summary>
+    Public Function Sample(ByVal Name As String) As String
+        Return File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Name))
+    End Function
+
+    ''' <summary>Sends Text from the PDM unit down the port.</summary>
+    Public Sub Send(ByVal Text As String)
+        File.AppendAllText(ComPort, Text)
+    End Sub
+
+    ''' <summary>Closes the forms, and the port that closing Step 2 leaves open, then the port file.</summary>
+    Public Sub CloseAll()
+        For Each Open As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If TypeOf Open Is frmStep2 Then DirectCast(Open, frmStep2).spData.Close()
+            Open.Close()
+        Next
+        File.Delete(ComPort)
     End Sub
 
     ''' <summary>
@@ -26,6 +57,7 @@ Public Module Ui
                     If Box.Modal AndAlso Not Answered.Contains(Box) AndAlso Seen.Count < Replies.Length Then
                         Answered.Add(Box)
                         Dim Reply As String = Replies(Seen.Count)
+                        ' Mono's message box keeps its text in this field.
                         Dim Message = Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                         If Message Is Nothing Then
                             Seen.Add(Box.Text)
