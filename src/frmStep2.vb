@@ -49,14 +49,7 @@ Public Class frmStep2
         ' Tests the whole accumulated buffer, so a tag split across two reads is still found.
         If strBuffer Like "*RECORDS AVAILABLE*" Then
 
-            ' Set before parsing so chunks queued behind this one are dropped.
-            IgnoreRest = True
-
             Call DoStep2()
-
-            btnNext.Enabled = True
-
-            GotDirectory = True
 
         End If
 
@@ -64,6 +57,12 @@ Public Class frmStep2
     End Sub
 
     Sub DoStep2()
+
+        ' Stopped for good: once the directory is in, no timeout prompt may follow.
+        tmr.Stop()
+
+        ' Set before parsing so chunks queued behind this one are dropped.
+        IgnoreRest = True
 
         TextBox1.Text = strBuffer
 
@@ -81,6 +80,9 @@ Public Class frmStep2
 
         strBuffer = ""
 
+        btnNext.Enabled = True
+
+        GotDirectory = True
 
     End Sub
 
@@ -199,6 +201,9 @@ Public Class frmStep2
 
         End Try
 
+        tmr.Interval = 5000
+        tmr.Start()
+
 
     End Sub
 
@@ -255,7 +260,7 @@ Public Class frmStep2
 
             End If
 
-            tmr.Start()
+            If Not GotDirectory Then tmr.Start()
 
         End If
 

@@ -28,6 +28,22 @@ Public Class Step2Tests
                      Program.Forms.frmStep3.txtPileList.Text)
     End Sub
 
+    <Fact>
+    Public Sub TakesADirectoryWithoutItsTrailerWhenTheTimeoutPromptIsAnsweredYes()
+        ShowStep2()
+        ' No brings the prompt back; a third prompt, after Yes, must never come.
+        Dim Seen = Answer("No", "Yes")
+        Send(Sample("directory.txt").Replace("3 RECORDS AVAILABLE" & vbLf, ""))
+        WaitFor(Function() Program.Forms.frmStep2.btnNext.Enabled, 60)
+        Assert.All(Seen, Sub(Prompt) Assert.StartsWith("The end tag was not found but it has been more than 5 seconds", Prompt))
+        Assert.Equal("A12: P7 (340 blows)" & vbCrLf & "A12: P8 (285 blows)" & vbCrLf & "B3: P1 (120 blows)" & vbCrLf,
+                     Program.Forms.frmStep3.txtPileList.Text)
+
+        Dim Quiet As Date = Now.AddSeconds(11)
+        WaitFor(Function() Now > Quiet)
+        Assert.Equal(2, Seen.Count)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
     End Sub

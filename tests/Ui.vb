@@ -6,6 +6,9 @@ Public Module Ui
 
     Public Const PortIsOpen As String = "Waiting for data from PDM unit..."
 
+    ' Answers the modal boxes of the test that runs.
+    Private Watch As Timer
+
     ''' <summary>Pumps the message loop until Condition holds.</summary>
     Public Sub WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 30)
         Dim Deadline As Date = Now.AddSeconds(Seconds)
@@ -33,30 +36,35 @@ Public Module Ui
         File.AppendAllText(ComPort, Text)
     End Sub
 
-    ''' <summary>Closes the forms, and the port that closing Step 2 leaves open, then the port file.</summary>
+    ''' <summary>
+    ''' Ends a test: stops answering, closes the forms and the port that closing Step 2 leaves
+    ''' open, drops Step 3 even if it was never shown, and deletes the port file.
+    ''' </summary>
     Public Sub CloseAll()
+        If Watch IsNot Nothing Then Watch.Dispose()
         For Each Open As Form In Application.OpenForms.Cast(Of Form).ToList()
             If TypeOf Open Is frmStep2 Then DirectCast(Open, frmStep2).spData.Close()
             Open.Close()
         Next
+        Program.Forms.frmStep3 = Nothing
         File.Delete(ComPort)
     End Sub
 
     ''' <summary>
-    ''' Gives each modal box that opens the next reply: the button to press on a message box, the
-    ''' file name to save as in a file dialog. Returns the text of each box answered (the message,
-    ''' or the dialog's title).
+    ''' Gives each modal box that opens the next reply, and any after the last the last one: the
+    ''' button to press on a message box, the file name to save as in a file dialog. Returns the
+    ''' text of each box answered (the message, or the dialog's title).
     ''' </summary>
     Public Function Answer(ByVal ParamArray Replies() As String) As List(Of String)
         Dim Seen As New List(Of String)
         Dim Answered As New List(Of Form)
-        Dim Watch As New Timer With {.Interval = 100}
+        Watch = New Timer With {.Interval = 100}
         AddHandler Watch.Tick,
             Sub()
                 For Each Box As Form In Application.OpenForms.Cast(Of Form).ToList()
-                    If Box.Modal AndAlso Not Answered.Contains(Box) AndAlso Seen.Count < Replies.Length Then
+                    If Box.Modal AndAlso Not Answered.Contains(Box) Then
                         Answered.Add(Box)
-                        Dim Reply As String = Replies(Seen.Count)
+                        Dim Reply As String = Replies(Math.Min(Seen.Count, Replies.Length - 1))
                         ' Mono's message box keeps its text in this field.
                         Dim Message = Box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                         If Message Is Nothing Then
@@ -69,7 +77,6 @@ Public Module Ui
                         Find(Of Button)(Box, Function(b) b.Text.Replace("&", "") = Reply).PerformClick()
                     End If
                 Next
-                If Seen.Count = Replies.Length Then Watch.Stop()
             End Sub
         Watch.Start()
         Return Seen
