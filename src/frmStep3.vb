@@ -124,6 +124,7 @@ Public Class frmStep3
             strFile.Write(strBuffer)
             strFile.Close()
             SaveSetting("PDMDownloader", "Settings", "IncludeDirectory", CStr(chkIncludeDirectory.Checked))
+            SaveSetting("PDMDownloader", "Settings", "LastFolder", System.IO.Path.GetDirectoryName(SaveFileDialog.FileName))
             MsgBox("The data has been saved to file " & SaveFileDialog.FileName & ".  You can download other files now, or click 'Done' to quit.", , My.Application.Info.Title)
         End If
 

@@ -1,7 +1,8 @@
 Public Class Step3Tests
     Implements IDisposable
 
-    Private ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+    ' Kept between tests: Mono's file dialog hangs when a folder it has shown is deleted.
+    Private ReadOnly Folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "PDMDownloader.Tests")).FullName
 
     ' Step 3 as the program reaches it: the directory received, then Next.
     Private Sub ShowStep3(ByVal IncludeDirectory As Boolean)
@@ -15,6 +16,8 @@ Public Class Step3Tests
 
     <Fact>
     Public Sub SavesEachPileWithTheDirectoryOnTopAndKeepsTheSetting()
+        SaveSetting("PDMDownloader", "Settings", "IncludeDirectory", "False")
+        SaveSetting("PDMDownloader", "Settings", "LastFolder", "")
         ShowStep3(True)
         Dim First = Path.Combine(Folder, "first.txt"), Second = Path.Combine(Folder, "second.txt")
         Dim Seen = Answer(First, "OK", Second, "OK")
@@ -28,6 +31,7 @@ Public Class Step3Tests
         Assert.Equal(Sample("directory.txt") & Sample("pile.txt"), File.ReadAllText(First))
         Assert.Equal(File.ReadAllText(First), File.ReadAllText(Second))
         Assert.Equal("True", GetSetting("PDMDownloader", "Settings", "IncludeDirectory"))
+        Assert.Equal(Folder, GetSetting("PDMDownloader", "Settings", "LastFolder"))
     End Sub
 
     <Fact>
@@ -45,7 +49,9 @@ Public Class Step3Tests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
-        Directory.Delete(Folder, True)
+        For Each Saved In Directory.GetFiles(Folder)
+            File.Delete(Saved)
+        Next
     End Sub
 
 End Class
