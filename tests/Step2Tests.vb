@@ -1,6 +1,9 @@
 Public Class Step2Tests
     Implements IDisposable
 
+    ' Step 3's list of the piles in stubs/directory.txt: neither its PILES rows nor its trailer.
+    Private Const Piles As String = "A12: P7 (340 blows)" & vbCrLf & "A12: P8 (285 blows)" & vbCrLf & "B3: P1 (120 blows)" & vbCrLf
+
     <Fact>
     Public Sub ReportsAPortThatCannotBeOpened()
         ComPort = Path.Combine(Path.GetTempPath(), "no-such-port")
@@ -24,8 +27,7 @@ Public Class Step2Tests
 
         Program.Forms.frmStep2.btnNext.PerformClick()
         WaitFor(Function() Program.Forms.frmStep3.Visible)
-        Assert.Equal("A12: P7 (340 blows)" & vbCrLf & "A12: P8 (285 blows)" & vbCrLf & "B3: P1 (120 blows)" & vbCrLf,
-                     Program.Forms.frmStep3.txtPileList.Text)
+        Assert.Equal(Piles, Program.Forms.frmStep3.txtPileList.Text)
     End Sub
 
     <Fact>
@@ -36,8 +38,7 @@ Public Class Step2Tests
         Send(Sample("directory.txt").Replace("3 RECORDS AVAILABLE" & vbLf, ""))
         WaitFor(Function() Program.Forms.frmStep2.btnNext.Enabled, 60)
         Assert.All(Seen, Sub(Prompt) Assert.StartsWith("The end tag was not found but it has been more than 5 seconds", Prompt))
-        Assert.Equal("A12: P7 (340 blows)" & vbCrLf & "A12: P8 (285 blows)" & vbCrLf & "B3: P1 (120 blows)" & vbCrLf,
-                     Program.Forms.frmStep3.txtPileList.Text)
+        Assert.Equal(Piles, Program.Forms.frmStep3.txtPileList.Text)
 
         Dim Quiet As Date = Now.AddSeconds(11)
         WaitFor(Function() Now > Quiet)
