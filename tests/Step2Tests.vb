@@ -24,6 +24,11 @@ Public Class Step2Tests
         Send(Directory.Substring(Split))
         WaitFor(Function() Program.Forms.frmStep2.btnNext.Enabled)
         Assert.Equal("Directory Information Received.", Program.Forms.frmStep2.lblTitle.Text)
+        ' The end tag was found, so no timeout prompt may follow.
+        Dim Seen = Answer("No")
+        Dim Quiet As Date = Now.AddSeconds(11)
+        WaitFor(Function() Now > Quiet)
+        Assert.Empty(Seen)
 
         Program.Forms.frmStep2.btnNext.PerformClick()
         WaitFor(Function() Program.Forms.frmStep3.Visible)
