@@ -117,15 +117,22 @@ Public Class frmStep3
         SaveFileDialog.InitialDirectory = GetSetting("PDMDownloader", "Settings", "LastFolder", "")
 
         If SaveFileDialog.ShowDialog() = DialogResult.OK Then
-            strFile = My.Computer.FileSystem.OpenTextFileWriter(SaveFileDialog.FileName, False)
-            If chkIncludeDirectory.Checked Then
-                strFile.Write(Directory)
-            End If
-            strFile.Write(strBuffer)
-            strFile.Close()
-            SaveSetting("PDMDownloader", "Settings", "IncludeDirectory", CStr(chkIncludeDirectory.Checked))
-            SaveSetting("PDMDownloader", "Settings", "LastFolder", System.IO.Path.GetDirectoryName(SaveFileDialog.FileName))
-            MsgBox("The data has been saved to file " & SaveFileDialog.FileName & ".  You can download other files now, or click 'Done' to quit.", , My.Application.Info.Title)
+            Try
+                strFile = My.Computer.FileSystem.OpenTextFileWriter(SaveFileDialog.FileName, False)
+                Try
+                    If chkIncludeDirectory.Checked Then
+                        strFile.Write(Directory)
+                    End If
+                    strFile.Write(strBuffer)
+                Finally
+                    strFile.Close()
+                End Try
+                SaveSetting("PDMDownloader", "Settings", "IncludeDirectory", CStr(chkIncludeDirectory.Checked))
+                SaveSetting("PDMDownloader", "Settings", "LastFolder", System.IO.Path.GetDirectoryName(SaveFileDialog.FileName))
+                MsgBox("The data has been saved to file " & SaveFileDialog.FileName & ".  You can download other files now, or click 'Done' to quit.", , My.Application.Info.Title)
+            Catch exDetails As Exception
+                MsgBox("The data could not be saved to file " & SaveFileDialog.FileName & ".  " & exDetails.Message, , My.Application.Info.Title)
+            End Try
         End If
 
         ' The buffer is cleared even when the dialog is cancelled, so a cancel drops that
